@@ -451,7 +451,8 @@ Public Class mFrmMT0541
             ' Blocks until the dialog closes.
             .ShowDialog()
 
-            ' Closing runs the FormClosed cleanup.
+            ' Closing runs the FormClosed cleanup. Mono ignores Close on a disabled form.
+            Me.Enabled = True
             Me.Close()
 
         End With

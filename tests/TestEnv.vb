@@ -16,7 +16,7 @@ Public Module TestEnv
         Using cnn As New SqliteConnection("Data Source=" & strFile)
             cnn.Open()
             For Each strText In {File.ReadAllText(Path.Combine(mstrBin, "DB", "schema.sql")),
-                                 File.ReadAllText(Path.Combine(mstrBin, "DB", "sample.sql")), strSql}
+                                 File.ReadAllText(Path.Combine(mstrBin, "DB", "sample.sql")), strSql & ";"}
                 Using cmd As New SqliteCommand(strText, cnn)
                     cmd.ExecuteNonQuery()
                 End Using

@@ -1,0 +1,13 @@
+Namespace clsBUNRI
+
+    ''' <summary>
+    ''' 分類マスタ: このプログラムでは接続を持つだけ (名称の取得と担当者変更は範囲指定画面が自分の SQL で行う)
+    ''' </summary>
+    Public Class mclsBUNRI
+
+        Public mcnnMate As OracleClient.OracleConnection
+        Public mobjcommDB As clsCommDB.mclsCommDB
+
+    End Class
+
+End Namespace
