@@ -1123,9 +1123,9 @@ Public Class mFrmMT0541
                     gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
                 End With
         End Select
-        ' Runs after every outcome of the Select above, including a cancelled or failed export.
-        ' Any existing target is deleted before the copy.
-        If gobjCommDB.gintSYS_TYPE <> 0 Then
+        ' Runs only when the file was created (status 0); a cancelled or failed export leaves the
+        ' target as it was. Any existing target is deleted before the copy.
+        If gobjCommDB.gintSYS_TYPE <> 0 And intMSG = 0 Then
             If System.IO.File.Exists(gstrTS_File) = True Then
                 System.IO.File.Delete(gstrTS_File)
             End If

@@ -4,18 +4,12 @@ Imports MT0541.clsCommDB
 Public Class CommDBTests
     Private ReadOnly mencShift_JIS As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
 
-    ''' <summary>一時フォルダーに INI\初期設定.xml と MATE.db (blnSchema なら schema.sql 入り) を作り、開始・接続した共通部品を返す。</summary>
+    ''' <summary>一時フォルダーに INI\初期設定.xml と MATE.db (blnSchema なら schema.sql と sample.sql 入り) を作り、開始・接続した共通部品を返す。</summary>
     Private Function fnc準備(Optional ByVal blnSchema As Boolean = True) As mclsCommDB
-        Dim strDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "CommDB_" & Guid.NewGuid.ToString("N"))
-        IO.Directory.CreateDirectory(IO.Path.Combine(strDir, "INI"))
+        Dim strDir As String = NewFolder()
         Dim strDb As String = IO.Path.Combine(strDir, "MATE.db")
         If blnSchema Then
-            '上位フォルダーから src/DB/schema.sql を探す
-            Dim strRoot As String = GetType(CommDBTests).Assembly.Location
-            Do Until IO.File.Exists(IO.Path.Combine(strRoot, "src", "DB", "schema.sql"))
-                strRoot = IO.Path.GetDirectoryName(strRoot.TrimEnd("/"c, "\"c))
-            Loop
-            Process.Start("sqlite3", """" & strDb & """ "".read '" & IO.Path.Combine(strRoot, "src", "DB", "schema.sql") & "'""").WaitForExit()
+            CreateDb(strDb)
         Else
             IO.File.WriteAllBytes(strDb, New Byte() {})
         End If

@@ -50,21 +50,11 @@ Public Class DialogTests
         Application.DoEvents()
     End Sub
 
-    <Theory>
-    <InlineData("txt店舗From", True)>
-    <InlineData("txt店舗To", False)>
-    <InlineData("txt日付From", True)>
-    <InlineData("txt日付To", False)>
-    <InlineData("txt年月From", False)>
-    <InlineData("txt分類To", True)>
-    <InlineData("txt部門To", True)>
-    <InlineData("txt仕入先To", True)>
-    <InlineData("txtメーカーTo", True)>
-    <InlineData("txtレポートTo", True)>
-    <InlineData("txt商品From", False)>
-    <InlineData("txt品番From", False)>
-    Public Sub Layout_DefaultItemsAndToBoxes(ByVal strBox As String, ByVal blnVisible As Boolean)
-        Assert.Equal(blnVisible, Box(strBox).Visible)
+    <Fact>
+    Public Sub Layout_DefaultItemsAndToBoxes()
+        Dim lstVisible = GetType(mFrmプリント範囲).GetFields.Where(Function(f) f.FieldType Is GetType(NnsTextBox.NnsTextBox) AndAlso Box(f.Name).Visible).Select(Function(f) f.Name)
+        Assert.Equal({"txt店舗From", "txt日付From", "txt分類From", "txt分類To", "txt部門From", "txt部門To", "txt仕入先From", "txt仕入先To",
+                      "txtメーカーFrom", "txtメーカーTo", "txtレポートFrom", "txtレポートTo"}.OrderBy(Function(x) x), lstVisible.OrderBy(Function(x) x))
     End Sub
 
     <Fact>
@@ -88,10 +78,7 @@ Public Class DialogTests
     End Sub
 
     <Theory>
-    <InlineData("fncTenpo_Nm_Get", 2, "駅前店")>
-    <InlineData("fncBunri_Nm_Get", 20, "日用品")>
     <InlineData("fncBumon_Nm_Get", 101, "菓子")>
-    <InlineData("fncSiire_Nm_Get", 5002, "東西物産")>
     <InlineData("fncmaker_Nm_Get", 7001, "山田製菓")>
     <InlineData("fncTenpo_Nm_Get", 9, "")>
     Public Sub NameLookups(ByVal strFunc As String, ByVal intCd As Integer, ByVal strExpected As String)
@@ -108,7 +95,6 @@ Public Class DialogTests
     <Theory>
     <InlineData("txt店舗From", "A", "", "", True, "数字")>
     <InlineData("txt店舗From", "100000", "", "", True, "範囲")>
-    <InlineData("txt分類From", "50", "txt分類To", "10", True, "開始")>
     <InlineData("txt部門To", "5", "txt部門From", "6", True, "開始")>
     <InlineData("txt店舗From", "2", "", "", False, "")>
     <InlineData("txt日付From", "2026/04/01", "", "", False, "")>

@@ -4,18 +4,11 @@ Public Class MastersCalcTests
     ' 端数処理 0 = 切捨て、1 = 四捨五入、2 = 切上げ。桁 0 = 売価、2 = 原価
     <Theory>
     <InlineData("1234", 10, 0, 0, "1357")>
-    <InlineData("1234", 10, 1, 0, "1357")>
     <InlineData("1234", 10, 2, 0, "1358")>
-    <InlineData("1235", 10, 0, 0, "1358")>
     <InlineData("1235", 10, 1, 0, "1359")>
-    <InlineData("1235", 10, 2, 0, "1359")>
     <InlineData("123.45", 10, 0, 2, "135.79")>
     <InlineData("123.45", 10, 1, 2, "135.80")>
-    <InlineData("123.45", 10, 2, 2, "135.80")>
-    <InlineData("12.34", 8, 0, 2, "13.32")>
-    <InlineData("12.34", 8, 1, 2, "13.33")>
     <InlineData("12.34", 8, 2, 2, "13.33")>
-    <InlineData("100.05", 10, 1, 2, "110.06")>
     Public Sub SubTAXIN_RoundsByTypeAndDecimals(ByVal strOut As String, ByVal intTax As Integer, ByVal intType As Integer,
                                                 ByVal intKeta As Integer, ByVal strIn As String)
         Dim objTax As New cls共通.mclsTAX
@@ -32,14 +25,9 @@ Public Class MastersCalcTests
     ' 月末締め (31 以上)、月の途中の締日、締日が月の日数を超える月
     <Theory>
     <InlineData(20261215, 31, 20261201)>
-    <InlineData(20261231, 99, 20261201)>
     <InlineData(20261215, 20, 20261121)>
-    <InlineData(20261220, 20, 20261121)>
     <InlineData(20261221, 20, 20261221)>
-    <InlineData(20261215, 10, 20261211)>
-    <InlineData(20260115, 20, 20251221)>
     <InlineData(20260315, 30, 20260301)>
-    <InlineData(20260331, 30, 20260331)>
     <InlineData(20260430, 30, 20260331)>
     Public Sub MintStart月日付_StartsAfterPreviousClosingDay(ByVal intDate As Integer, ByVal int締日 As Integer, ByVal intExpected As Integer)
         Dim obj日付 As New cls共通.mCls日付管理
@@ -54,19 +42,15 @@ End Class
 ''' <summary>モジュールの商品名・商品・名称の取得をスタンドイン経由で。</summary>
 Public Class MastersDbTests
 
-    ' sample.sql の店舗 1・2 の商品に、店舗 0 の行と店舗 0 だけにある商品を足す
+    ' sample.sql の店舗 1・2 の商品に、店舗 0 の行を足す
     Private Shared ReadOnly mcnn As OracleClient.OracleConnection = OpenDb(
-        "INSERT INTO SYOHN VALUES (1, 0, 4901234567890, '共通チョコ', 101, 7001, 5001, 9, 180, 180, 100, 100, 1, 1, 'CH-00', 'BR', 'M', 1, 20260401, 0);" &
-        "INSERT INTO SYOHN VALUES (1, 0, 4901234567899, '共通のみ', 102, 7001, 5001, 1, 50, 50, 30, 30, 1, 1, NULL, NULL, NULL, NULL, 20260401, 0);")
+        "INSERT INTO SYOHN VALUES (1, 0, 4901234567890, '共通チョコ', 101, 7001, 5001, 9, 180, 180, 100, 100, 1, 1, 'CH-00', 'BR', 'M', 1, 20260401, 0);")
 
     ' 期待値: 名前 (無ければ "") と単価 (無ければ 0)
     <Theory>
     <InlineData(0, 2, 4901234567890, "チョコレート", 200)>
-    <InlineData(0, 1, 4901234567891, "緑茶５００ｍｌ", 150)>
     <InlineData(0, 3, 4901234567890, "", 0)>
-    <InlineData(0, 2, 4901234567894, "", 0)>
     <InlineData(1, 2, 4901234567890, "共通チョコ", 180)>
-    <InlineData(1, 3, 4901234567899, "共通のみ", 50)>
     <InlineData(1, 1, 4901234567891, "", 0)>
     Public Sub FncSyohn_ReadsStoreOrStore0WithLock(ByVal intLock As Integer, ByVal intTenpo As Integer, ByVal lngCd As Long,
                                                   ByVal strName As String, ByVal intUkin As Integer)

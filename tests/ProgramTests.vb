@@ -147,6 +147,29 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
+    Public Sub F8_SystemType1_CopiesUserFileToCsvFolder()
+        Using prog As New Prog
+            Dim strUser As String = prog.FilePath("USER", Environment.UserName)
+            Directory.CreateDirectory(strUser)
+            Directory.CreateDirectory(prog.FilePath("out"))
+            prog.Ini("XmlCSV_WRITE_PATH") = prog.FilePath("out")
+            prog.Ini("XmlCSV_WRITE_Last") = "0"
+            prog.Start()
+            prog.Keys("F8")
+            prog.WaitWindow("ＣＳＶ書出し$")
+            prog.Keys("Escape")            'キャンセルでは何も写さない
+            prog.WaitWindow("^ＣＳＶ書出しを中止しました。$")
+            Assert.Empty(Directory.GetFiles(prog.FilePath("out")))
+            prog.ClickMain()
+            prog.Keys("F8")
+            prog.WaitWindow("ＣＳＶ書出し$")
+            prog.Keys("Return")            'ユーザーのフォルダーに既定の名前で書く
+            prog.WaitWindow("^ＣＳＶ書出しが終了しました。$")
+            Assert.Equal(File.ReadAllBytes(Path.Combine(strUser, "棚卸記入表_MT0541.csv")), File.ReadAllBytes(prog.FilePath("out", "棚卸記入表_MT0541.csv")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ShiftF5_PrinterKeptAcrossRestart()
         Using prog As New Prog
             prog.Start()
