@@ -1,6 +1,3 @@
-Imports Xunit
-Imports MT0541.clsCommDB
-
 Public Class CommDBTests
     Private ReadOnly mencShift_JIS As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
 

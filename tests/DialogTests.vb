@@ -1,6 +1,3 @@
-Imports System.Reflection
-Imports MT0541.Frmプリント範囲
-
 ''' <summary>範囲指定画面: 既定定義の配置、入力チェック、F3 中止、担当者変更、使用不可のキー。</summary>
 Public Class DialogTests
     Implements IDisposable

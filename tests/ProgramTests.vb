@@ -1,6 +1,3 @@
-Imports System.Text
-Imports System.Xml.Linq
-
 ''' <summary>
 ''' 利用者と同じ動かし方: ビルドしたプログラムを自分のフォルダー (設定・データベース付き) で Mono から起動し、
 ''' xdotool でキーを送る (Xvfb の DISPLAY が要る)。

@@ -1,5 +1,3 @@
-Imports Mono.Data.Sqlite
-
 ''' <summary>テスト用の作業フォルダーとデータベース (schema.sql + sample.sql) を作る。</summary>
 Public Module TestEnv
 

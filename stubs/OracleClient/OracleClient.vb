@@ -7,9 +7,6 @@
 '  Oracle の書き方は SQLite 用に直す: NVL( → IFNULL(、(+) の外部結合 → LEFT JOIN … ON、
 '  SYSDATE → 現在の日時、FROM DUAL → 省略。
 '=========================================================
-Imports System.Collections
-Imports System.Text.RegularExpressions
-Imports Mono.Data.Sqlite
 
 Namespace System.Data.OracleClient
 
