@@ -16,7 +16,7 @@ Public Class FrmMT0541_設定
         Me.Text = gstrPGMID & " 設定"
         Me.ClientSize = New Size(420, 110)
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
-        Me.StartPosition = FormStartPosition.CenterParent
+        Me.StartPosition = FormStartPosition.CenterScreen
         Me.MaximizeBox = False
         Me.MinimizeBox = False
 
