@@ -11,7 +11,6 @@
 Namespace System.Data.OracleClient
 
     Public Class OracleConnection
-        Implements IDisposable
 
         Public Property ConnectionString As String = ""
         Friend mcnnSqlite As SqliteConnection
@@ -45,10 +44,6 @@ Namespace System.Data.OracleClient
         Public Sub Close()
             If mcnnSqlite IsNot Nothing Then mcnnSqlite.Close()
         End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
-        End Sub
     End Class
 
     Public Class OracleException
@@ -67,7 +62,6 @@ Namespace System.Data.OracleClient
     End Class
 
     Public Class OracleCommand
-        Implements IDisposable
 
         Public Property CommandText As String = ""
         Public Property Connection As OracleConnection
@@ -104,9 +98,6 @@ Namespace System.Data.OracleClient
             End Using
             Return New OracleDataReader(dtb)
         End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-        End Sub
 
         ''' <summary>Oracle の SQL を SQLite の SQL に直す。</summary>
         Friend Shared Function fncSQLite変換(ByVal strSql As String) As String
