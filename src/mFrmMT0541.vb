@@ -1093,8 +1093,9 @@ Public Class mFrmMT0541
                             End If
                         End With
                         gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
-                        ' Remembered only when the header and every row were written.
-                        gstrIniCSV_WRITE_PATHLast = gobjCommDB.mstrCSV_Write_Path
+                        ' Remembered only when the header and every row were written; with system
+                        ' type 1 the folder is the per-user one, so the copy's folder stays remembered.
+                        If gobjCommDB.gintSYS_TYPE = 0 Then gstrIniCSV_WRITE_PATHLast = gobjCommDB.mstrCSV_Write_Path
                     End If
                 End If
 

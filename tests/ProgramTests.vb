@@ -149,8 +149,8 @@ Public Class ProgramTests
             Dim strUser As String = prog.FilePath("USER", Environment.UserName)
             Directory.CreateDirectory(strUser)
             Directory.CreateDirectory(prog.FilePath("out"))
-            prog.Ini("XmlCSV_WRITE_PATH") = prog.FilePath("out")
-            prog.Ini("XmlCSV_WRITE_Last") = "0"
+            prog.Ini("XmlCSV_WRITE_PATHLast") = prog.FilePath("out")
+            prog.Ini("XmlCSV_WRITE_Last") = "1"
             prog.Start()
             prog.Keys("F8")
             prog.WaitWindow("ＣＳＶ書出し$")
@@ -163,6 +163,15 @@ Public Class ProgramTests
             prog.Keys("Return")            'ユーザーのフォルダーに既定の名前で書く
             prog.WaitWindow("^ＣＳＶ書出しが終了しました。$")
             Assert.Equal(File.ReadAllBytes(Path.Combine(strUser, "棚卸記入表_MT0541.csv")), File.ReadAllBytes(prog.FilePath("out", "棚卸記入表_MT0541.csv")))
+            File.Delete(prog.FilePath("out", "棚卸記入表_MT0541.csv"))
+            prog.ClickMain()
+            prog.Keys("F8")                '２回目も同じＣＳＶフォルダーへ写す
+            prog.WaitWindow("ＣＳＶ書出し$")
+            prog.Keys("Return")
+            prog.WaitWindow("^ＣＳＶ書出しが終了しました。$")
+            Assert.True(File.Exists(prog.FilePath("out", "棚卸記入表_MT0541.csv")))
+            Assert.True(prog.F1Exit())
+            Assert.Equal(prog.FilePath("out"), prog.Ini("XmlCSV_WRITE_PATHLast"))
         End Using
     End Sub
 

@@ -39,6 +39,7 @@ Namespace cls共通
             With btnCancel
                 .Text = "キャンセル"
                 .Location = New Point(210, 90)
+                .Width = 90
                 .DialogResult = DialogResult.Cancel
             End With
             Me.Controls.AddRange(New Control() {txtTANTO, txtPASS, btnOK, btnCancel})
