@@ -470,7 +470,7 @@ Module ModMT0541_Main
     ''' </summary>
     Public Sub SubSNAME_Get()
 
-        gdtbSNAME.Clear()
+        gdtbSNAME.Reset()
         Dim arPKey(0) As DataColumn
         arPKey(0) = gdtbSNAME.Columns.Add("CD", GetType(Integer))
         gdtbSNAME.Columns("CD").DefaultValue = 0

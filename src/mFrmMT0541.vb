@@ -1126,7 +1126,7 @@ Public Class mFrmMT0541
         End Select
         ' Runs only when the file was created (status 0); a cancelled or failed export leaves the
         ' target as it was. Any existing target is deleted before the copy.
-        If gobjCommDB.gintSYS_TYPE <> 0 And intMSG = 0 Then
+        If gobjCommDB.gintSYS_TYPE = 1 And intMSG = 0 Then
             If System.IO.File.Exists(gstrTS_File) = True Then
                 System.IO.File.Delete(gstrTS_File)
             End If
@@ -1272,22 +1272,18 @@ Public Class mFrmMT0541
                     ReDim gobjBumon.mudtBUMON(0)
                     gobjBumon.mudtBUMON(0).mintKAISYA = gintIni会社
                     gobjBumon.mudtBUMON(0).mintCD = CInt(dtROW("Bumon"))
-                    ' If fnc部門_get fails, dec変換後TAX is not assigned in this branch. It still holds
-                    ' the last value computed, which is the previous row's tax-inclusive purchase
-                    ' price, or 0 on the first row.
-                    If gobjBumon.fnc部門_get Then
-                        If gobjBumon.mudtBUMON(0).mintURITAX = 2 Then
-                            dec変換後TAX = CDec(dtROW("UKIN"))
-                        Else
-                            gobjTax.mdecTAXOutData = CDec(dtROW("UKIN"))
-                            gobjTax.mintTAX = gdecTaxN
-                            gobjTax.mintInType = gintHasuu
-                            ' Selling prices are converted with zero decimal places; the purchase
-                            ' side below uses 2.
-                            gobjTax.mintInKeta = 0
-                            gobjTax.subTAXIN()
-                            dec変換後TAX = gobjTax.mdecTAXInData
-                        End If
+                    ' If fnc部門_get fails, the price is converted as for any other code.
+                    If gobjBumon.fnc部門_get AndAlso gobjBumon.mudtBUMON(0).mintURITAX = 2 Then
+                        dec変換後TAX = CDec(dtROW("UKIN"))
+                    Else
+                        gobjTax.mdecTAXOutData = CDec(dtROW("UKIN"))
+                        gobjTax.mintTAX = gdecTaxN
+                        gobjTax.mintInType = gintHasuu
+                        ' Selling prices are converted with zero decimal places; the purchase
+                        ' side below uses 2.
+                        gobjTax.mintInKeta = 0
+                        gobjTax.subTAXIN()
+                        dec変換後TAX = gobjTax.mdecTAXInData
 
                     End If
                 Else
@@ -1316,22 +1312,18 @@ Public Class mFrmMT0541
                         ReDim gobjBumon.mudtBUMON(0)
                         gobjBumon.mudtBUMON(0).mintKAISYA = gintIni会社
                         gobjBumon.mudtBUMON(0).mintCD = CInt(dtROW("Bumon"))
-                        ' If this lookup fails, dec変換後TAX still holds the tax-inclusive selling
-                        ' price computed above for this same row, and that value is written as the
-                        ' purchase price.
-                        If gobjBumon.fnc部門_get Then
-                            If gobjBumon.mudtBUMON(0).mintSIRTAX = 2 Then
-                                dec変換後TAX = CDec(dtROW("DKIN"))
-                            Else
-                                gobjTax.mdecTAXOutData = CDec(dtROW("DKIN"))
-                                gobjTax.mintTAX = gdecTaxN
-                                gobjTax.mintInType = gintHasuu
-                                ' Two decimal places for purchase prices, matching the "#0.00"
-                                ' output below.
-                                gobjTax.mintInKeta = 2
-                                gobjTax.subTAXIN()
-                                dec変換後TAX = gobjTax.mdecTAXInData
-                            End If
+                        ' If this lookup fails, the price is converted as for any other code.
+                        If gobjBumon.fnc部門_get AndAlso gobjBumon.mudtBUMON(0).mintSIRTAX = 2 Then
+                            dec変換後TAX = CDec(dtROW("DKIN"))
+                        Else
+                            gobjTax.mdecTAXOutData = CDec(dtROW("DKIN"))
+                            gobjTax.mintTAX = gdecTaxN
+                            gobjTax.mintInType = gintHasuu
+                            ' Two decimal places for purchase prices, matching the "#0.00"
+                            ' output below.
+                            gobjTax.mintInKeta = 2
+                            gobjTax.subTAXIN()
+                            dec変換後TAX = gobjTax.mdecTAXInData
                         End If
                     Else
                         gobjTax.mdecTAXOutData = CDec(dtROW("DKIN"))
@@ -1771,7 +1763,7 @@ Public Class mFrmMT0541
                     If Fncデータ取得実行() Then
                         gintPrintType = 1
                         clsFrmRptPrint.ShowDialog()
-                        clsFrmRptPrint = Nothing
+                        clsFrmRptPrint.Dispose()
                     End If
 
 
@@ -1792,7 +1784,7 @@ Public Class mFrmMT0541
                         gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
                         gFrmプリント範囲.CntFP.Refresh()
                         clsFrmRptPrint.ShowDialog()
-                        clsFrmRptPrint = Nothing
+                        clsFrmRptPrint.Dispose()
                         With gobjCommDB
                             If .FncGET_MSG(25, 25) = True Then
                                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
@@ -1827,7 +1819,7 @@ Public Class mFrmMT0541
                             '---PDF項目書込完了
                             gintPrintType = 3
                             clsFrmRptPrint.ShowDialog()
-                            clsFrmRptPrint = Nothing
+                            clsFrmRptPrint.Dispose()
                         End If
                     Else
                         With gobjCommDB
@@ -1930,7 +1922,7 @@ Public Class mFrmMT0541
 
 
             If gudt項目Data(20).mintFlag = 1 Then
-                If CLng(Replace(gFrmプリント範囲.txt日付From.Text, "/", "")) = 0 And CLng(Replace(gFrmプリント範囲.txt日付To.Text, "/", "")) >= 99999999 Then
+                If CLng(Replace(gFrmプリント範囲.txt年月日From.Text, "/", "")) = 0 And CLng(Replace(gFrmプリント範囲.txt年月日To.Text, "/", "")) >= 99999999 Then
                 Else
                     .gPara基本(1).blnWhereFlag = True
                     If gudt項目Data(20).mintToTxtFlag = 1 Then

@@ -74,6 +74,7 @@ Public Class MastersDbTests
         gdtbSNAME = New DataTable
 
         SubSNAME_Get()
+        SubSNAME_Get()                  '読み直しても表は作り直せる
 
         Assert.Equal("名称２", FncSname_NM_Get(2))
         Assert.Equal("", FncSname_NM_Get(40))
