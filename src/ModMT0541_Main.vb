@@ -234,7 +234,7 @@ Module ModMT0541_Main
     Public gintIni端末 As Integer           '端末CODE
     Public gstrIni端末名称 As String
     Public glngIni担当者 As Long           '担当者CODE
-    Public gintInt複数起動 As Integer
+    Public gintIni複数起動 As Integer
     Public gstrIniオラクル As String
     Public gstrIniCSV_READ_PATH As String
     Public gstrIniCSV_READ_PATHLast As String

@@ -8,7 +8,7 @@ Namespace Frmプリント範囲
         Inherits Form
 
         Public Structure Command項目
-            Public mstrConnand As String
+            Public mstrCommand As String
         End Structure
 
         Public Structure チェックボックス項目
