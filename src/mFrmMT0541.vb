@@ -363,56 +363,56 @@ Public Class mFrmMT0541
 
             .CntFP.mcntFP_Init() 'ファンクションキー初期化
             .CntFP.mcntFPintF_FUNC(0) = True
-            .CntFP.mcntFPintF_FUNC(1) = True
-            .CntFP.mcntFPstrL_NAME(1) = "F1"
-            .CntFP.mcntFPstrB_NAME(1) = "終了"
-            .CntFP.mcntFPcolBColor(1) = Color.LightCoral
-            .CntFP.mcntFPcolFColor(1) = Color.Black
-            .CntFP.mcntFPintF_FUNC(3) = False
-            .CntFP.mcntFPstrL_NAME(3) = "F3"
-            .CntFP.mcntFPstrB_NAME(3) = "中止"
-            .CntFP.mcntFPcolBColor(3) = Color.LightPink
-            .CntFP.mcntFPcolFColor(3) = Color.Red
-            .CntFP.mcntFPintF_FUNC(5) = False
-            .CntFP.mcntFPstrL_NAME(5) = "F5"
-            .CntFP.mcntFPstrB_NAME(5) = "表示"
-            .CntFP.mcntFPcolBColor(5) = gcolB表示
-            .CntFP.mcntFPcolFColor(5) = gcolF表示
-            .CntFP.mcntFPintF_FUNC(6) = False
-            .CntFP.mcntFPstrL_NAME(6) = "F6"
-            .CntFP.mcntFPstrB_NAME(6) = "即印字"
-            .CntFP.mcntFPcolBColor(6) = gcolB即印字
-            .CntFP.mcntFPcolFColor(6) = gcolF即印字
-            .CntFP.mcntFPintF_FUNC(7) = False
-            .CntFP.mcntFPstrL_NAME(7) = "F7"
-            .CntFP.mcntFPstrB_NAME(7) = "ＰＤＦ"
-            .CntFP.mcntFPcolBColor(7) = gcolBＰＤＦ
-            .CntFP.mcntFPcolFColor(7) = gcolFＰＤＦ
-            .CntFP.mcntFPintF_FUNC(8) = True
-            .CntFP.mcntFPstrL_NAME(8) = "F8"
-            .CntFP.mcntFPstrB_NAME(8) = "ＣＳＶ"
-            .CntFP.mcntFPcolBColor(8) = gcolBＣＳＶ
-            .CntFP.mcntFPcolFColor(8) = gcolFＣＳＶ
+            .CntFP.mcntFPintF_FUNC(C_F終了) = True
+            .CntFP.mcntFPstrL_NAME(C_F終了) = "F1"
+            .CntFP.mcntFPstrB_NAME(C_F終了) = "終了"
+            .CntFP.mcntFPcolBColor(C_F終了) = Color.LightCoral
+            .CntFP.mcntFPcolFColor(C_F終了) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F中止) = False
+            .CntFP.mcntFPstrL_NAME(C_F中止) = "F3"
+            .CntFP.mcntFPstrB_NAME(C_F中止) = "中止"
+            .CntFP.mcntFPcolBColor(C_F中止) = Color.LightPink
+            .CntFP.mcntFPcolFColor(C_F中止) = Color.Red
+            .CntFP.mcntFPintF_FUNC(C_F印刷) = False
+            .CntFP.mcntFPstrL_NAME(C_F印刷) = "F5"
+            .CntFP.mcntFPstrB_NAME(C_F印刷) = "表示"
+            .CntFP.mcntFPcolBColor(C_F印刷) = gcolB表示
+            .CntFP.mcntFPcolFColor(C_F印刷) = gcolF表示
+            .CntFP.mcntFPintF_FUNC(C_F即印刷) = False
+            .CntFP.mcntFPstrL_NAME(C_F即印刷) = "F6"
+            .CntFP.mcntFPstrB_NAME(C_F即印刷) = "即印字"
+            .CntFP.mcntFPcolBColor(C_F即印刷) = gcolB即印字
+            .CntFP.mcntFPcolFColor(C_F即印刷) = gcolF即印字
+            .CntFP.mcntFPintF_FUNC(C_FＰＤＦ) = False
+            .CntFP.mcntFPstrL_NAME(C_FＰＤＦ) = "F7"
+            .CntFP.mcntFPstrB_NAME(C_FＰＤＦ) = "ＰＤＦ"
+            .CntFP.mcntFPcolBColor(C_FＰＤＦ) = gcolBＰＤＦ
+            .CntFP.mcntFPcolFColor(C_FＰＤＦ) = gcolFＰＤＦ
+            .CntFP.mcntFPintF_FUNC(C_FＣＳＶ) = True
+            .CntFP.mcntFPstrL_NAME(C_FＣＳＶ) = "F8"
+            .CntFP.mcntFPstrB_NAME(C_FＣＳＶ) = "ＣＳＶ"
+            .CntFP.mcntFPcolBColor(C_FＣＳＶ) = gcolBＣＳＶ
+            .CntFP.mcntFPcolFColor(C_FＣＳＶ) = gcolFＣＳＶ
             .CntFP.mcntFPintF_FUNC(9) = False
             .CntFP.mcntFPstrL_NAME(9) = "F9"
             .CntFP.mcntFPstrB_NAME(9) = "再分析"
             .CntFP.mcntFPcolBColor(9) = gcolBＣＳＶ
             .CntFP.mcntFPcolFColor(9) = gcolFＣＳＶ
-            .CntFP.mcntFPintF_FUNC(12) = False
-            .CntFP.mcntFPstrL_NAME(12) = "F12"
-            .CntFP.mcntFPstrB_NAME(12) = "実行"
-            .CntFP.mcntFPcolBColor(12) = Color.White
-            .CntFP.mcntFPcolFColor(12) = Color.Black
-            .CntFP.mcntFPintF_FUNC(13) = False
-            .CntFP.mcntFPstrL_NAME(13) = "F1 "
-            .CntFP.mcntFPstrB_NAME(13) = "担当者"
-            .CntFP.mcntFPcolBColor(13) = Color.LightGray
-            .CntFP.mcntFPcolFColor(13) = Color.Black
-            .CntFP.mcntFPintF_FUNC(17) = False
-            .CntFP.mcntFPstrL_NAME(17) = "F5 "
-            .CntFP.mcntFPstrB_NAME(17) = "設定"
-            .CntFP.mcntFPcolBColor(17) = Color.LightGray
-            .CntFP.mcntFPcolFColor(17) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F実行) = False
+            .CntFP.mcntFPstrL_NAME(C_F実行) = "F12"
+            .CntFP.mcntFPstrB_NAME(C_F実行) = "実行"
+            .CntFP.mcntFPcolBColor(C_F実行) = Color.White
+            .CntFP.mcntFPcolFColor(C_F実行) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F担当) = False
+            .CntFP.mcntFPstrL_NAME(C_F担当) = "F1 "
+            .CntFP.mcntFPstrB_NAME(C_F担当) = "担当者"
+            .CntFP.mcntFPcolBColor(C_F担当) = Color.LightGray
+            .CntFP.mcntFPcolFColor(C_F担当) = Color.Black
+            .CntFP.mcntFPintF_FUNC(C_F設定) = False
+            .CntFP.mcntFPstrL_NAME(C_F設定) = "F5 "
+            .CntFP.mcntFPstrB_NAME(C_F設定) = "設定"
+            .CntFP.mcntFPcolBColor(C_F設定) = Color.LightGray
+            .CntFP.mcntFPcolFColor(C_F設定) = Color.Black
 
             ' Copies flags 1–24; the explicit Fkey settings below take precedence.
             For i = 1 To 24
@@ -428,15 +428,15 @@ Public Class mFrmMT0541
             .CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "00000")
             .CntHP.mcntHP_Disp()
 
-            .Fkey(1) = True
-            .Fkey(3) = True
-            .Fkey(5) = False
-            .Fkey(6) = False
-            .Fkey(7) = False
-            .Fkey(8) = True
-            .Fkey(12) = False
-            .Fkey(13) = True
-            .Fkey(17) = True
+            .Fkey(C_F終了) = True
+            .Fkey(C_F中止) = True
+            .Fkey(C_F印刷) = False
+            .Fkey(C_F即印刷) = False
+            .Fkey(C_FＰＤＦ) = False
+            .Fkey(C_FＣＳＶ) = True
+            .Fkey(C_F実行) = False
+            .Fkey(C_F担当) = True
+            .Fkey(C_F設定) = True
 
             .subFkey_Function()
 
@@ -1736,7 +1736,7 @@ Public Class mFrmMT0541
             'ファンクションキー押下げ処理判断
             Select Case intI
 
-                Case 17 '設定
+                Case C_F設定 '設定
                     Dim FrmMT0541_設定 As New FrmMT0541_設定
 
                     FrmMT0541_設定.ShowDialog()
@@ -1745,7 +1745,7 @@ Public Class mFrmMT0541
                     ' Redraws the function keys after the settings dialog closes.
                     .CntFP.cntsubFP_Disp(1)
 
-                Case 1 ' F1
+                Case C_F終了 ' F1
                     ' Copies the staff number back from the dialog so FormClosed can save it.
                     glngIni担当者 = .glngIni担当者
                     .Close()
@@ -1753,7 +1753,7 @@ Public Class mFrmMT0541
                     ' the shared objects.
                     Me.Close()
 
-                Case 5 'F5 '表示
+                Case C_F印刷 'F5 '表示
 
                     '実行条件設定チェック
                     If fnc実行条件チェック() = False Then
@@ -1767,7 +1767,7 @@ Public Class mFrmMT0541
                     End If
 
 
-                Case 6 'F6 'プリント
+                Case C_F即印刷 'F6 'プリント
 
                     '実行条件設定チェック
                     If fnc実行条件チェック() = False Then
@@ -1793,7 +1793,7 @@ Public Class mFrmMT0541
                         gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
                     End If
 
-                Case 7 'F7
+                Case C_FＰＤＦ 'F7
 
                     '実行条件設定チェック
                     If fnc実行条件チェック() = False Then
@@ -1828,7 +1828,7 @@ Public Class mFrmMT0541
                         .CntFP.cntsubFP_Disp(5)
                     End If
 
-                Case 8 'F8
+                Case C_FＣＳＶ 'F8
 
                     '実行条件設定チェック
                     If fnc実行条件チェック() = False Then
