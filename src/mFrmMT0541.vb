@@ -446,7 +446,7 @@ Public Class mFrmMT0541
             Call SubSNAME_Get() '名称マスター項目取得
 
             ' The first radio button of group 1 is selected before the dialog appears.
-            .gudtラジオボックス項目Data(1).mblnchkNm1_Chk = True
+            .gudtラジオボックス項目Data(C_ラジオ1).mblnchkNm1_Chk = True
 
             ' Blocks until the dialog closes.
             .ShowDialog()
@@ -573,72 +573,72 @@ Public Class mFrmMT0541
         strSplit = Split(mXml画面定義.Xmlタイトル, ",", , vbBinaryCompare)        'タイトル
         Call sub各項目定義変換処理(strSplit, 0)
         strSplit = Split(mXml画面定義.Xml店舗, ",", , vbBinaryCompare)        '店舗
-        Call sub各項目定義変換処理(strSplit, 1)
+        Call sub各項目定義変換処理(strSplit, C_店舗)
         strSplit = Split(mXml画面定義.Xml年月, ",", , vbBinaryCompare)        '年月
-        Call sub各項目定義変換処理(strSplit, 2)
+        Call sub各項目定義変換処理(strSplit, C_年月)
         strSplit = Split(mXml画面定義.Xml日付, ",", , vbBinaryCompare)        '日付
-        Call sub各項目定義変換処理(strSplit, 3)
+        Call sub各項目定義変換処理(strSplit, C_日付)
         strSplit = Split(mXml画面定義.Xml大分類, ",", , vbBinaryCompare)        '大分類
-        Call sub各項目定義変換処理(strSplit, 4)
+        Call sub各項目定義変換処理(strSplit, C_大分)
         strSplit = Split(mXml画面定義.Xml分類, ",", , vbBinaryCompare)        '分類
-        Call sub各項目定義変換処理(strSplit, 5)
+        Call sub各項目定義変換処理(strSplit, C_分類)
         strSplit = Split(mXml画面定義.Xml部門, ",", , vbBinaryCompare)        '部門
-        Call sub各項目定義変換処理(strSplit, 6)
+        Call sub各項目定義変換処理(strSplit, C_部門)
         strSplit = Split(mXml画面定義.Xml仕入先, ",", , vbBinaryCompare)        '仕入先
-        Call sub各項目定義変換処理(strSplit, 7)
+        Call sub各項目定義変換処理(strSplit, C_仕入先)
         strSplit = Split(mXml画面定義.Xmlメーカー, ",", , vbBinaryCompare)        'メーカー
-        Call sub各項目定義変換処理(strSplit, 8)
+        Call sub各項目定義変換処理(strSplit, C_メーカー)
         strSplit = Split(mXml画面定義.Xml商品, ",", , vbBinaryCompare)        '商品
-        Call sub各項目定義変換処理(strSplit, 9)
+        Call sub各項目定義変換処理(strSplit, C_商品)
         strSplit = Split(mXml画面定義.Xml得意先, ",", , vbBinaryCompare)        '得意先
-        Call sub各項目定義変換処理(strSplit, 10)
+        Call sub各項目定義変換処理(strSplit, C_得意先)
         strSplit = Split(mXml画面定義.Xml担当者, ",", , vbBinaryCompare)        '担当者
-        Call sub各項目定義変換処理(strSplit, 11)
+        Call sub各項目定義変換処理(strSplit, C_担当者)
         strSplit = Split(mXml画面定義.Xmlクラス, ",", , vbBinaryCompare)        'クラス
-        Call sub各項目定義変換処理(strSplit, 12)
+        Call sub各項目定義変換処理(strSplit, C_クラス)
         strSplit = Split(mXml画面定義.Xml委託, ",", , vbBinaryCompare)        '委託
-        Call sub各項目定義変換処理(strSplit, 13)
+        Call sub各項目定義変換処理(strSplit, C_委託)
         strSplit = Split(mXml画面定義.Xmlレポート, ",", , vbBinaryCompare)        'レポート
-        Call sub各項目定義変換処理(strSplit, 14)
+        Call sub各項目定義変換処理(strSplit, C_レポート)
         strSplit = Split(mXml画面定義.Xmlレジ, ",", , vbBinaryCompare)        'レジ
-        Call sub各項目定義変換処理(strSplit, 15)
+        Call sub各項目定義変換処理(strSplit, C_レジ)
         strSplit = Split(mXml画面定義.Xml品番, ",", , vbBinaryCompare)        '品番
-        Call sub各項目定義変換処理(strSplit, 16)
+        Call sub各項目定義変換処理(strSplit, C_品番)
         strSplit = Split(mXml画面定義.Xmlカラー, ",", , vbBinaryCompare)        'カラー
-        Call sub各項目定義変換処理(strSplit, 17)
+        Call sub各項目定義変換処理(strSplit, C_カラー)
         strSplit = Split(mXml画面定義.Xmlサイズ, ",", , vbBinaryCompare)        'サイズ
-        Call sub各項目定義変換処理(strSplit, 18)
+        Call sub各項目定義変換処理(strSplit, C_サイズ)
         strSplit = Split(mXml画面定義.Xml季節, ",", , vbBinaryCompare)        '季節
-        Call sub各項目定義変換処理(strSplit, 19)
+        Call sub各項目定義変換処理(strSplit, C_季節)
         strSplit = Split(mXml画面定義.Xml年月日, ",", , vbBinaryCompare)        '年月日
-        Call sub各項目定義変換処理(strSplit, 20)
+        Call sub各項目定義変換処理(strSplit, C_年月日)
         strSplit = Split(mXml画面定義.Xml年月日２, ",", , vbBinaryCompare)        '年月日
-        Call sub各項目定義変換処理(strSplit, 21)
+        Call sub各項目定義変換処理(strSplit, C_年月日２)
         strSplit = Split(mXml画面定義.Xml年月日３, ",", , vbBinaryCompare)        '年月日
-        Call sub各項目定義変換処理(strSplit, 22)
+        Call sub各項目定義変換処理(strSplit, C_年月日３)
         strSplit = Split(mXml画面定義.Xml年月日４, ",", , vbBinaryCompare)        '年月日
-        Call sub各項目定義変換処理(strSplit, 23)
+        Call sub各項目定義変換処理(strSplit, C_年月日４)
 
         strSplit = Split(mXml画面定義.Xmlチェック1, ",", , vbBinaryCompare)        'チェックボックス 1
-        Call subチェックボックス定義変換処理(strSplit, 1)
+        Call subチェックボックス定義変換処理(strSplit, C_チェック1)
         strSplit = Split(mXml画面定義.Xmlチェック2, ",", , vbBinaryCompare)        'チェックボックス 2
-        Call subチェックボックス定義変換処理(strSplit, 2)
+        Call subチェックボックス定義変換処理(strSplit, C_チェック2)
 
         strSplit = Split(mXml画面定義.Xmlラジオ1, ",", , vbBinaryCompare)        'ラジオボックス 1
-        Call subラジオボックス定義変換処理(strSplit, 1)
+        Call subラジオボックス定義変換処理(strSplit, C_ラジオ1)
         strSplit = Split(mXml画面定義.Xmlラジオ2, ",", , vbBinaryCompare)        'ラジオボックス 2
-        Call subラジオボックス定義変換処理(strSplit, 2)
+        Call subラジオボックス定義変換処理(strSplit, C_ラジオ2)
         strSplit = Split(mXml画面定義.Xmlラジオ3, ",", , vbBinaryCompare)        'ラジオボックス 3
-        Call subラジオボックス定義変換処理(strSplit, 3)
+        Call subラジオボックス定義変換処理(strSplit, C_ラジオ3)
 
         strSplit = Split(mXml画面定義.Xml帳票ヘッダーA, ",", , vbBinaryCompare)        '帳票ヘッダー定義A
-        Call sub帳票ヘッダー項目定義変換処理(strSplit, 1)
+        Call sub帳票ヘッダー項目定義変換処理(strSplit, C_ヘッダー1)
         strSplit = Split(mXml画面定義.Xml帳票ヘッダーB, ",", , vbBinaryCompare)        '帳票ヘッダー定義B
-        Call sub帳票ヘッダー項目定義変換処理(strSplit, 2)
+        Call sub帳票ヘッダー項目定義変換処理(strSplit, C_ヘッダー2)
         strSplit = Split(mXml画面定義.Xml帳票ヘッダーC, ",", , vbBinaryCompare)        '帳票ヘッダー定義C
-        Call sub帳票ヘッダー項目定義変換処理(strSplit, 3)
+        Call sub帳票ヘッダー項目定義変換処理(strSplit, C_ヘッダー3)
         strSplit = Split(mXml画面定義.Xml帳票ヘッダーD, ",", , vbBinaryCompare)        '帳票ヘッダー定義D
-        Call sub帳票ヘッダー項目定義変換処理(strSplit, 4)
+        Call sub帳票ヘッダー項目定義変換処理(strSplit, C_ヘッダー4)
         gstrPrinterNm = mXml画面定義.Xmlプリンター        'プリンター
         ' Parsed last, after all layout records.
         strSplit = Split(mstrCommand, ",", , vbBinaryCompare)
@@ -771,7 +771,7 @@ Public Class mFrmMT0541
             End If
             ' Only 品番 has text bounds; for every other item, text that is not numeric throws on
             ' conversion.
-            If intI = 16 Then
+            If intI = C_品番 Then
                 .mstrInitFrom = strData(13)
                 .mstrInitTo = strData(14).Trim
             Else
@@ -885,7 +885,7 @@ Public Class mFrmMT0541
             ' With 99999 the store box is focused when item 1 has Flag 1; otherwise the store is
             ' fixed and focus goes to the date.
             If gintIni処理店舗 = 99999 Then
-                If .gudt項目Data(1).mintFlag = 1 Then
+                If .gudt項目Data(C_店舗).mintFlag = 1 Then
                     .txt店舗From.Focus()
                     .txt店舗From.SelectAll()
                 Else
@@ -1173,7 +1173,7 @@ Public Class mFrmMT0541
         Dim intL As Integer
 
         strData = ""
-        intL = 2
+        intL = C_ヘッダー2
         ' Header record B (index 2) supplies the column titles, and its positions must line up
         ' with fncCSV_Write_Item. Fields 1, 3, 4, 5 and 6 pair with store, department, department
         ' name, product and name. Fields 7–9 pair with HINBAN, COLOR and SSIZE only when
@@ -1890,11 +1890,11 @@ Public Class mFrmMT0541
         With gFrm集計明細
 
             '店舗(From)
-            If gudt項目Data(1).mintFlag <> 0 Then
+            If gudt項目Data(C_店舗).mintFlag <> 0 Then
                 ' 99999 means any store may be chosen. Any other value fixes the range to that one
                 ' store, whatever the text boxes hold.
                 If gintIni処理店舗 = 99999 Then
-                    If gudt項目Data(1).mintFlag = 10 Or gudt項目Data(1).mintFlag = 11 Then
+                    If gudt項目Data(C_店舗).mintFlag = 10 Or gudt項目Data(C_店舗).mintFlag = 11 Then
                         sub店舗_範囲_To_集計()
                     Else
                         ' CLng throws on empty or non-numeric text, so these boxes must hold
@@ -1902,7 +1902,7 @@ Public Class mFrmMT0541
                         If CLng(gFrmプリント範囲.txt店舗From.Text) = 0 And CLng(gFrmプリント範囲.txt店舗To.Text) >= 99999 Then
                             .gPara基本(3).blnWhereFlag = False
                         Else
-                            If gudt項目Data(1).mintToTxtFlag = 1 Then
+                            If gudt項目Data(C_店舗).mintToTxtFlag = 1 Then
                                 .gPara基本(3).blnWhereFlag = True
                                 .gPara基本(3).lngFrom = CLng(gFrmプリント範囲.txt店舗From.Text)
                                 .gPara基本(3).lngTo = CLng(gFrmプリント範囲.txt店舗To.Text)
@@ -1921,11 +1921,11 @@ Public Class mFrmMT0541
             End If
 
 
-            If gudt項目Data(20).mintFlag = 1 Then
+            If gudt項目Data(C_年月日).mintFlag = 1 Then
                 If CLng(Replace(gFrmプリント範囲.txt年月日From.Text, "/", "")) = 0 And CLng(Replace(gFrmプリント範囲.txt年月日To.Text, "/", "")) >= 99999999 Then
                 Else
                     .gPara基本(1).blnWhereFlag = True
-                    If gudt項目Data(20).mintToTxtFlag = 1 Then
+                    If gudt項目Data(C_年月日).mintToTxtFlag = 1 Then
                         .gPara基本(1).lngFrom = CLng(Replace(gFrmプリント範囲.txt年月日From.Text, "/", ""))
                         .gPara基本(1).lngTo = CLng(Replace(gFrmプリント範囲.txt年月日To.Text, "/", ""))
                     Else
@@ -1936,11 +1936,11 @@ Public Class mFrmMT0541
                 End If
             End If
             '分類Form
-            If gudt項目Data(5).mintFlag = 1 Then
+            If gudt項目Data(C_分類).mintFlag = 1 Then
                 If CLng(gFrmプリント範囲.txt分類From.Text) = 0 And CLng(gFrmプリント範囲.txt分類To.Text) >= 9999 Then
                 Else
                     .gPara基本(5).blnWhereFlag = True
-                    If gudt項目Data(5).mintToTxtFlag = 1 Then
+                    If gudt項目Data(C_分類).mintToTxtFlag = 1 Then
                         .gPara基本(5).lngFrom = CLng(gFrmプリント範囲.txt分類From.Text)
                         .gPara基本(5).lngTo = CLng(gFrmプリント範囲.txt分類To.Text)
                     Else
@@ -1952,14 +1952,14 @@ Public Class mFrmMT0541
             End If
 
             '部門(From)
-            If gudt項目Data(6).mintFlag <> 0 Then
-                If gudt項目Data(6).mintFlag = 10 Or gudt項目Data(6).mintFlag = 11 Then
+            If gudt項目Data(C_部門).mintFlag <> 0 Then
+                If gudt項目Data(C_部門).mintFlag = 10 Or gudt項目Data(C_部門).mintFlag = 11 Then
                     sub部門_範囲_To_集計()
                 Else
                     If CLng(gFrmプリント範囲.txt部門From.Text) = 0 And CLng(gFrmプリント範囲.txt部門To.Text) >= 9999 Then
                     Else
                         .gPara基本(6).blnWhereFlag = True
-                        If gudt項目Data(6).mintToTxtFlag = 1 Then
+                        If gudt項目Data(C_部門).mintToTxtFlag = 1 Then
                             .gPara基本(6).lngFrom = CLng(gFrmプリント範囲.txt部門From.Text)
                             .gPara基本(6).lngTo = CLng(gFrmプリント範囲.txt部門To.Text)
                         Else
@@ -1971,14 +1971,14 @@ Public Class mFrmMT0541
                 End If
             End If
 
-            If gudt項目Data(7).mintFlag <> 0 Then
-                If gudt項目Data(7).mintFlag = 10 Or gudt項目Data(7).mintFlag = 11 Then
+            If gudt項目Data(C_仕入先).mintFlag <> 0 Then
+                If gudt項目Data(C_仕入先).mintFlag = 10 Or gudt項目Data(C_仕入先).mintFlag = 11 Then
                     sub仕入先_範囲_To_集計()
                 Else
                     If CLng(gFrmプリント範囲.txt仕入先From.Text) = 0 And CLng(gFrmプリント範囲.txt仕入先To.Text) >= 999999 Then
                     Else
                         .gPara基本(7).blnWhereFlag = True
-                        If gudt項目Data(7).mintToTxtFlag = 1 Then
+                        If gudt項目Data(C_仕入先).mintToTxtFlag = 1 Then
                             .gPara基本(7).lngFrom = CLng(gFrmプリント範囲.txt仕入先From.Text)
                             .gPara基本(7).lngTo = CLng(gFrmプリント範囲.txt仕入先To.Text)
                         Else
@@ -1990,14 +1990,14 @@ Public Class mFrmMT0541
                 End If
             End If
 
-            If gudt項目Data(8).mintFlag <> 0 Then
-                If gudt項目Data(8).mintFlag = 10 Or gudt項目Data(8).mintFlag = 11 Then
+            If gudt項目Data(C_メーカー).mintFlag <> 0 Then
+                If gudt項目Data(C_メーカー).mintFlag = 10 Or gudt項目Data(C_メーカー).mintFlag = 11 Then
                     subメーカー_範囲_To_集計()
                 Else
                     If CLng(gFrmプリント範囲.txtメーカーFrom.Text) = 0 And CLng(gFrmプリント範囲.txtメーカーTo.Text) >= 999999999 Then
                     Else
                         .gPara基本(8).blnWhereFlag = True
-                        If gudt項目Data(8).mintToTxtFlag = 1 Then
+                        If gudt項目Data(C_メーカー).mintToTxtFlag = 1 Then
                             .gPara基本(8).lngFrom = CLng(gFrmプリント範囲.txtメーカーFrom.Text)
                             .gPara基本(8).lngTo = CLng(gFrmプリント範囲.txtメーカーTo.Text)
                         Else
@@ -2008,11 +2008,11 @@ Public Class mFrmMT0541
                 End If
             End If
 
-            If gudt項目Data(12).mintFlag = 1 Then
+            If gudt項目Data(C_クラス).mintFlag = 1 Then
                 If CLng(gFrmプリント範囲.txtクラスFrom.Text) = 0 And CLng(gFrmプリント範囲.txtクラスTo.Text) >= 9999 Then
                 Else
                     .gPara基本(9).blnWhereFlag = True
-                    If gudt項目Data(12).mintToTxtFlag = 1 Then
+                    If gudt項目Data(C_クラス).mintToTxtFlag = 1 Then
                         .gPara基本(9).lngFrom = CLng(gFrmプリント範囲.txtクラスFrom.Text)
                         .gPara基本(9).lngTo = CLng(gFrmプリント範囲.txtクラスTo.Text)
                     Else
@@ -2023,13 +2023,13 @@ Public Class mFrmMT0541
                 End If
             End If
 
-            If gudt項目Data(9).mintFlag <> 0 Then
+            If gudt項目Data(C_商品).mintFlag <> 0 Then
                 ' The thirteen-digit ceiling is beyond Int32, which is why the 商品 bounds stay Long
                 ' through Fncデータ取得実行.
                 If CLng(gFrmプリント範囲.txt商品From.Text) = 0 And CLng(gFrmプリント範囲.txt商品To.Text) >= 9999999999999 Then
                 Else
                     .gPara基本(10).blnWhereFlag = True
-                    If gudt項目Data(9).mintToTxtFlag = 1 Then
+                    If gudt項目Data(C_商品).mintToTxtFlag = 1 Then
                         .gPara基本(10).lngFrom = CLng(gFrmプリント範囲.txt商品From.Text)
                         .gPara基本(10).lngTo = CLng(gFrmプリント範囲.txt商品To.Text)
                     Else
@@ -2039,11 +2039,11 @@ Public Class mFrmMT0541
                 End If
             End If
 
-            If gudt項目Data(11).mintFlag = 1 Then
+            If gudt項目Data(C_担当者).mintFlag = 1 Then
                 If CLng(gFrmプリント範囲.txt担当者From.Text) = 0 And CLng(gFrmプリント範囲.txt担当者To.Text) >= 9999999999999 Then
                 Else
                     .gPara基本(11).blnWhereFlag = True
-                    If gudt項目Data(11).mintToTxtFlag = 1 Then
+                    If gudt項目Data(C_担当者).mintToTxtFlag = 1 Then
                         .gPara基本(11).lngFrom = CLng(gFrmプリント範囲.txt担当者From.Text)
                         .gPara基本(11).lngTo = CLng(gFrmプリント範囲.txt担当者To.Text)
                     Else
@@ -2052,11 +2052,11 @@ Public Class mFrmMT0541
                     End If
                 End If
             End If
-            If gudt項目Data(10).mintFlag = 1 Then
+            If gudt項目Data(C_得意先).mintFlag = 1 Then
                 If CLng(gFrmプリント範囲.txt得意先From.Text) = 0 And CLng(gFrmプリント範囲.txt得意先To.Text) >= 9999999999999 Then
                 Else
                     .gPara基本(12).blnWhereFlag = True
-                    If gudt項目Data(10).mintToTxtFlag = 1 Then
+                    If gudt項目Data(C_得意先).mintToTxtFlag = 1 Then
                         .gPara基本(12).lngFrom = CLng(gFrmプリント範囲.txt得意先From.Text)
                         .gPara基本(12).lngTo = CLng(gFrmプリント範囲.txt得意先To.Text)
                     Else
@@ -2067,11 +2067,11 @@ Public Class mFrmMT0541
             End If
 
 
-            If gudt項目Data(14).mintFlag = 1 Then
+            If gudt項目Data(C_レポート).mintFlag = 1 Then
                 If CLng(gFrmプリント範囲.txtレポートFrom.Text) = 0 And CLng(gFrmプリント範囲.txtレポートTo.Text) >= 9999 Then
                 Else
                     .gPara基本(16).blnWhereFlag = True
-                    If gudt項目Data(14).mintToTxtFlag = 1 Then
+                    If gudt項目Data(C_レポート).mintToTxtFlag = 1 Then
                         .gPara基本(16).lngFrom = CLng(gFrmプリント範囲.txtレポートFrom.Text)
                         .gPara基本(16).lngTo = CLng(gFrmプリント範囲.txtレポートTo.Text)
                     Else
@@ -2081,13 +2081,13 @@ Public Class mFrmMT0541
                 End If
             End If
 
-            If gudt項目Data(16).mintFlag = 1 Then
+            If gudt項目Data(C_品番).mintFlag = 1 Then
                 ' 品番 is the only text range. The To box is compared as a string, and the bounds go
                 ' to gstrHINBANFrom and gstrHINBANTo rather than lngFrom and lngTo.
                 If gFrmプリント範囲.txt品番From.Text.Trim = "" And gFrmプリント範囲.txt品番to.Text >= "zzzzzzzzzzzzzzz" Then
                 Else
                     .gPara基本(26).blnWhereFlag = True
-                    If gudt項目Data(16).mintToTxtFlag = 1 Then
+                    If gudt項目Data(C_品番).mintToTxtFlag = 1 Then
                         .gstrHINBANFrom = gFrmプリント範囲.txt品番From.Text
                         .gstrHINBANTo = gFrmプリント範囲.txt品番to.Text
                     Else
@@ -2097,11 +2097,11 @@ Public Class mFrmMT0541
                 End If
             End If
 
-            If gudt項目Data(17).mintFlag = 1 Then
+            If gudt項目Data(C_カラー).mintFlag = 1 Then
                 If CLng(gFrmプリント範囲.txtカラーFrom.Text) = 0 And CLng(gFrmプリント範囲.txtカラーTo.Text) >= 999 Then
                 Else
                     .gPara基本(27).blnWhereFlag = True
-                    If gudt項目Data(17).mintToTxtFlag = 1 Then
+                    If gudt項目Data(C_カラー).mintToTxtFlag = 1 Then
                         .gPara基本(27).lngFrom = CLng(gFrmプリント範囲.txtカラーFrom.Text)
                         .gPara基本(27).lngTo = CLng(gFrmプリント範囲.txtカラーTo.Text)
                     Else
@@ -2111,11 +2111,11 @@ Public Class mFrmMT0541
                 End If
             End If
 
-            If gudt項目Data(18).mintFlag = 1 Then
+            If gudt項目Data(C_サイズ).mintFlag = 1 Then
                 If CLng(gFrmプリント範囲.txtサイズFrom.Text) = 0 And CLng(gFrmプリント範囲.txtサイズTo.Text) >= 999 Then
                 Else
                     .gPara基本(28).blnWhereFlag = True
-                    If gudt項目Data(18).mintToTxtFlag = 1 Then
+                    If gudt項目Data(C_サイズ).mintToTxtFlag = 1 Then
                         .gPara基本(28).lngFrom = CLng(gFrmプリント範囲.txtサイズFrom.Text)
                         .gPara基本(28).lngTo = CLng(gFrmプリント範囲.txtサイズTo.Text)
                     Else
@@ -2125,14 +2125,14 @@ Public Class mFrmMT0541
                 End If
 
             End If
-            If gudt項目Data(19).mintFlag <> 0 Then
-                If gudt項目Data(19).mintFlag = 10 Or gudt項目Data(19).mintFlag = 11 Then
+            If gudt項目Data(C_季節).mintFlag <> 0 Then
+                If gudt項目Data(C_季節).mintFlag = 10 Or gudt項目Data(C_季節).mintFlag = 11 Then
                     sub季節_範囲_To_集計()
                 Else
                     If CLng(gFrmプリント範囲.txt季節From.Text) = 0 And CLng(gFrmプリント範囲.txt季節To.Text) >= 999 Then
                     Else
                         .gPara基本(29).blnWhereFlag = True
-                        If gudt項目Data(19).mintToTxtFlag = 1 Then
+                        If gudt項目Data(C_季節).mintToTxtFlag = 1 Then
                             .gPara基本(29).lngFrom = CLng(gFrmプリント範囲.txt季節From.Text)
                             .gPara基本(29).lngTo = CLng(gFrmプリント範囲.txt季節To.Text)
                         Else
