@@ -855,7 +855,6 @@ Public Class mFrmMT0541
         End With
     End Sub
     Public Sub gFrmプリント範囲_TxtIn(ByVal e As Integer)
-        Dim intI As Integer = e
 
     End Sub
     Public Sub gFrmプリント範囲_ShownGo()
@@ -899,13 +898,11 @@ Public Class mFrmMT0541
     End Sub
 
     Public Sub gFrmプリント範囲_TxtChg(ByVal e As Integer)
-        Dim intI As Integer = e
         With gFrmプリント範囲
         End With
     End Sub
 
     Public Sub gFrmプリント範囲_Lost(ByVal e As Integer)
-        Dim intI As Integer = e
 
         ' Returns quietly when FormClosed has already released the dialog.
         If gFrmプリント範囲 Is Nothing = True Then
@@ -924,10 +921,9 @@ Public Class mFrmMT0541
     End Sub
 
     Public Sub gFrmプリント範囲_Rbn1Chg(ByVal e As Integer)
-        Dim intI As Integer = e
         With gFrmプリント範囲
 
-            Select Case intI
+            Select Case e
 
                 Case 1
 
@@ -944,10 +940,9 @@ Public Class mFrmMT0541
     End Sub
 
     Public Sub gFrmプリント範囲_Rbn2Chg(ByVal e As Integer)
-        Dim intI As Integer = e
         With gFrmプリント範囲
 
-            Select Case intI
+            Select Case e
 
                 Case 1
 
@@ -964,10 +959,9 @@ Public Class mFrmMT0541
     End Sub
 
     Public Sub gFrmプリント範囲_Rbn3Chg(ByVal e As Integer)
-        Dim intI As Integer = e
         With gFrmプリント範囲
 
-            Select Case intI
+            Select Case e
 
                 Case 1
 
@@ -984,10 +978,9 @@ Public Class mFrmMT0541
     End Sub
 
     Public Sub gFrmプリント範囲_Chk1Chg(ByVal e As Integer)
-        Dim intI As Integer = e
         With gFrmプリント範囲
 
-            Select Case intI
+            Select Case e
 
                 Case 1
 
@@ -1004,10 +997,9 @@ Public Class mFrmMT0541
     End Sub
 
     Public Sub gFrmプリント範囲_Chk2Chg(ByVal e As Integer)
-        Dim intI As Integer = e
         With gFrmプリント範囲
 
-            Select Case intI
+            Select Case e
 
                 Case 1
 
@@ -1024,7 +1016,6 @@ Public Class mFrmMT0541
     End Sub
 
     Public Sub gFrmプリント範囲_Got(ByVal e As Integer)
-        Dim intI As Integer = e
     End Sub
 
     ''' <summary>
@@ -1034,7 +1025,6 @@ Public Class mFrmMT0541
     Private Sub subＣＳＶ書出処理()
 
         '----- 変数定義 -----
-        Dim strMSG As String      '出力メッセージ
         Dim intMSG As Integer      '処理フラグ
 
 
@@ -1070,10 +1060,9 @@ Public Class mFrmMT0541
         End If
 
 
-        ' Shows the save dialog; the status and file name are read right after.
+        ' Shows the save dialog; its status is read right after.
         gobjCommDB.pfcCSV_Write_Main()
         'CSVﾌｧｲﾙ作成
-        strMSG = gobjCommDB.mstrCSV_Write_File_Name
         intMSG = gobjCommDB.mintCSV_Write_Status
 
         Select Case intMSG
@@ -1335,7 +1324,7 @@ Public Class mFrmMT0541
                     End If
                 End If
 
-                strData = strData & Format(CDec(dec変換後TAX), "#0.00") & ","
+                strData = strData & Format(dec変換後TAX, "#0.00") & ","
                 ' Stops at the first failed write. Rows already written stay in the output, and
                 ' the caller then skips the success message and does not remember the path.
                 If FncCSV_Write(strData) = False Then
@@ -1511,11 +1500,7 @@ Public Class mFrmMT0541
     ''' detached row and is never added to gdtbSyohn_H.
     ''' </summary>
     Private Sub SubSyohn_Get(ByVal intTenpo As Integer, ByVal lngJan As Long)
-        Dim Key(1) As Object
         Dim rowC As DataRow
-
-        Key(0) = intTenpo
-        Key(1) = lngJan
 
         rowC = gdtbSyohn_H.NewRow
 
@@ -1724,7 +1709,6 @@ Public Class mFrmMT0541
         Dim clsFrmRptPrint As New mFrmRptPrint()
 
         With gFrmプリント範囲
-            Dim intI As Integer = e
             ' Resets the progress bar to a maximum of 20 before any key is handled.
             .CntFP.mcntFPintPbar(0) = 20
             .CntFP.mcntFPintPbar(1) = 0
@@ -1734,7 +1718,7 @@ Public Class mFrmMT0541
             .CntFP.cntsubFP_Disp(5)
 
             'ファンクションキー押下げ処理判断
-            Select Case intI
+            Select Case e
 
                 Case C_F設定 '設定
                     Dim FrmMT0541_設定 As New FrmMT0541_設定
@@ -1840,7 +1824,6 @@ Public Class mFrmMT0541
                     End If
             End Select
         End With
-        e = 0
     End Sub
 
     ''' <summary>
@@ -2289,7 +2272,6 @@ Public Class mFrmMT0541
     Private Function subPDFFile_Out() As Integer
 
         '----- 変数定義 -----
-        Dim strMSG As String      '出力メッセージ
         Dim intMSG As Integer      '処理フラグ
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
@@ -2302,7 +2284,6 @@ Public Class mFrmMT0541
         gobjCommDB.pfcCSV_Write_Main()
 
         'CSVﾌｧｲﾙ作成
-        strMSG = gobjCommDB.mstrCSV_Write_File_Name
         intMSG = gobjCommDB.mintCSV_Write_Status
 
         Select Case intMSG
